@@ -379,6 +379,7 @@ Public Class mFrmHINBAN_OUT
 
             Fkey = .mcntFPintF_FUNC
             .cntsubFP_Disp(1)
+            gcntFP = CntFP
         End With
 
         'コントロールの初期処理を行う
@@ -475,11 +476,9 @@ Public Class mFrmHINBAN_OUT
         mstrSQL = ""
         mstrSQL_Main = ""
         mstrSQL_Where = ""
-        ' Equal From and To take the single-brand branch. There only txtinPnl1_F is read, and
-        ' mlngCond1_To keeps its earlier value. When a caller hands in a brand, mlngCond1_From and
-        ' mlngCond1_To are both left at 0, so this branch reads the inherited brand that subP_継承
-        ' put in txtinPnl1_F.
-        If mlngCond1_From = mlngCond1_To Then
+        ' A brand handed in by a caller (subP_継承) takes the single-brand branch; every other
+        ' search reads both boxes.
+        If mlngInCond1_From <> 0 Then
             '（住所）マスターモードなので、リストビュー表示時に絞込みを行う。
             bln番号範囲 = True
             ' Assigning Text to a Long converts the string, so an empty or non-numeric box raises
@@ -488,9 +487,6 @@ Public Class mFrmHINBAN_OUT
         Else
             bln番号範囲 = False
             mlngCond1_From = txtinPnl1_F.Text
-            ' After this the stored range matches the boxes, e.g. 0 and 999999999 on first
-            ' display. A later search compares these stored values, not the boxes, to choose the
-            ' branch.
             mlngCond1_To = txtinPnl1_T.Text
         End If
         '取得するＳＱＬの作成
