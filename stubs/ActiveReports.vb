@@ -143,7 +143,7 @@ Namespace DataDynamics.ActiveReports
             mstrBookmark = Nothing
             RaiseEvent Format(Me, EventArgs.Empty)
             Dim img As New Image With {.Bookmark = mstrBookmark}
-            If Not BackColor.IsEmpty Then img.Items.Add(New PageItem With {.Kind = 0, .Rect = New RectangleF(0, 0, 11, Height), .Color = BackColor})
+            If Not BackColor.IsEmpty Then img.Items.Add(New PageItem With {.Kind = 0, .Rect = New RectangleF(0, 0, Controls.Max(Function(c) c.Location.Right), Height), .Color = BackColor})
             For Each ctl As ARControl In Controls
                 img.Items.Add(ctl.fncItem())
             Next
@@ -236,8 +236,8 @@ Namespace DataDynamics.ActiveReports
             Next
         End Sub
 
-        'sngScale は Graphics の１インチあたりの単位数（画面 96、印刷 100 など）
-        Public Sub Draw(ByVal g As Graphics, ByVal sngScale As Single)
+        'sngScale は Graphics の１インチあたりの単位数（dpi）
+        Friend Sub Draw(ByVal g As Graphics, ByVal sngScale As Single)
             Using fmt As New StringFormat With {.LineAlignment = StringAlignment.Center, .FormatFlags = StringFormatFlags.NoWrap}
                 For Each itm As PageItem In Items
                     Dim rct As New RectangleF(itm.Rect.X * sngScale, itm.Rect.Y * sngScale, itm.Rect.Width * sngScale, itm.Rect.Height * sngScale)
@@ -247,6 +247,7 @@ Namespace DataDynamics.ActiveReports
                                 g.FillRectangle(br, rct)
                             End Using
                         Case 1
+                            rct.Inflate(-0.04F * sngScale, 0)
                             fmt.Alignment = itm.Align
                             Using br As New SolidBrush(itm.Color)
                                 g.DrawString(itm.Text, itm.Font, br, rct, fmt)
@@ -303,8 +304,11 @@ Namespace DataDynamics.ActiveReports
                     End Using
                 End If
                 If Not showStatusDialog Then pd.PrintController = New StandardPrintController
+                '印刷の Graphics（1/100 インチ）へはページ画像で描く（Mono は印刷時の文字配置が崩れるため）
                 AddHandler pd.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
-                                             Pages(intPage).Draw(e.Graphics, 100)
+                                             Using bmp As Bitmap = Pages(intPage).fncImage(Me, 200)
+                                                 e.Graphics.DrawImage(bmp, 0, 0, PageWidth * 100, PageHeight * 100)
+                                             End Using
                                              intPage += 1
                                              e.HasMorePages = intPage < Pages.Count
                                          End Sub
