@@ -666,14 +666,12 @@ Public Class mFrmHINBAN_OUT
 #Region "F3 中止ボタン"
     '初期入力状態にする
     Private Sub subProc_Cancel()
-        ' This resets the boxes to 0 to 999999999 and shows the To controls again. mlngCond1_From
-        ' and mlngCond1_To are not changed here.
+        ' The brand boxes go back as subIntcob1 first set them: 0 to 999999999, or the brand a
+        ' caller handed in, still locked. mlngCond1_From and mlngCond1_To are not changed here.
         dgvBody.Visible = False
         NnsTxtSearch.Text = ""
         Fkey(F選択) = False
-        subP_Reset()
-        txtinPnl1_F.Text = "0"
-        txtinPnl1_T.Text = "999999999"
+        subIntcob1()
         txtinPnl2_F.Text = "0"
         txtinPnl2_T.Text = "999999999"
         NnsTxtSearch.Focus()
