@@ -363,13 +363,7 @@ Namespace DataDynamics.ActiveReports.Viewer
             End Set
         End Property
 
-        Public ReadOnly Property CurrentPage As Integer
-            Get
-                Return mintPage
-            End Get
-        End Property
-
-        Public Sub ShowPage(ByVal intPage As Integer)
+        Private Sub ShowPage(ByVal intPage As Integer)
             If intPage < 1 OrElse intPage > mdoc.Pages.Count Then Return
             mintPage = intPage
             mpicPage.Image = mdoc.Pages(intPage - 1).fncImage(mdoc, 96)
