@@ -63,8 +63,6 @@ Namespace DataDynamics.ActiveReports
             Dim secFoot As Section = Sections.fncOfType(GetType(PageFooter))
             Dim intPerPage As Integer = Math.Max(1, CInt(Math.Floor((Document.PageHeight - msngMargin * 2 - secHead.Height - secFoot.Height) / secDetail.Height + 0.001)))
             Dim intPages As Integer = Math.Max(1, CInt(Math.Ceiling(lstRows.Count / intPerPage)))
-            Document.Pages.Clear()
-            Document.Bookmarks.Clear()
             For intPage As Integer = 1 To intPages
                 Dim objPage As New Page
                 Dim sngY As Single = msngMargin
@@ -86,14 +84,13 @@ Namespace DataDynamics.ActiveReports
     End Class
 
     Public Class Field
-        Public Name As String
         Public Value As Object
     End Class
 
     Public Class FieldCollection
         Private mdicField As New Dictionary(Of String, Field)
         Public Sub Add(ByVal strName As String)
-            mdicField(strName) = New Field With {.Name = strName}
+            mdicField(strName) = New Field
         End Sub
         Default Public ReadOnly Property Item(ByVal strName As String) As Field
             Get
