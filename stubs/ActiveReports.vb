@@ -5,7 +5,6 @@
 ' System.Drawing.Printing による印刷、ビューア、ＰＤＦ出力（ページ画像のＰＤＦ）を行う。
 ' 位置・大きさの単位はインチ。
 Imports System.Drawing.Printing
-Imports System.Xml
 
 Namespace DataDynamics.ActiveReports
 
