@@ -3,6 +3,8 @@
 ' レイアウト（.rpx）の読込み、DataInitialize → FetchData（EOF まで）→ Detail.Format の実行、
 ' ページ分け（各ページにページヘッダ、ページ番号・総ページ数）、Graphics への描画、
 ' System.Drawing.Printing による印刷、ビューア、ＰＤＦ出力（ページ画像のＰＤＦ）を行う。
+' 印刷はページ画像を、レイアウトの幅・高さの用紙（横向き指定なし）で送る。横向き指定では
+' CUPS が２頁目以降を回して切ってしまうため。
 ' 位置・大きさの単位はインチ。
 Imports System.Drawing.Printing
 
@@ -30,7 +32,6 @@ Namespace DataDynamics.ActiveReports
                 xmlDoc.Load(stm)
             End Using
             Dim xmlPage As XmlElement = xmlDoc.SelectSingleNode("//PageSettings")
-            Document.Landscape = (xmlPage.GetAttribute("Orientation") = "Landscape")
             Document.PageWidth = CSng(Val(xmlPage.GetAttribute("PaperWidth")))
             Document.PageHeight = CSng(Val(xmlPage.GetAttribute("PaperHeight")))
             msngMargin = CSng(Val(xmlPage.GetAttribute("Margin")))
@@ -281,7 +282,6 @@ Namespace DataDynamics.ActiveReports
         Public ReadOnly Pages As New List(Of Page)
         Public ReadOnly Bookmarks As New List(Of Bookmark)
         Public ReadOnly Printer As New PrinterSettings
-        Public Landscape As Boolean
         Public PageWidth As Single
         Public PageHeight As Single
 
@@ -290,10 +290,8 @@ Namespace DataDynamics.ActiveReports
             Dim intPage As Integer = 0
             Using pd As New PrintDocument
                 pd.PrinterSettings = Printer
-                pd.DefaultPageSettings.Landscape = Landscape
-                For Each psz As PaperSize In Printer.PaperSizes
-                    If psz.Kind = PaperKind.A4 Then pd.DefaultPageSettings.PaperSize = psz
-                Next
+                '用紙はレイアウトの幅・高さのまま（先頭の注記のとおり横向き指定は使わない）
+                pd.DefaultPageSettings.PaperSize = New PaperSize("A4", CInt(PageWidth * 100), CInt(PageHeight * 100))
                 If showPrintDialog Then
                     Using dlg As New PrintDialog With {.Document = pd}
                         If dlg.ShowDialog() <> DialogResult.OK Then Return False

@@ -76,5 +76,25 @@ Public Class ReportTests
             Threading.Thread.Sleep(500)
         Next
         Assert.NotNull(strNew)
+        '２頁目も横長の用紙に正立して印字され、右端の列まで出ていること
+        Dim strPng As String = Path.Combine(Path.GetTempPath(), "hinban_page2")
+        File.Delete(strPng & ".png")
+        For intLP As Integer = 1 To 20
+            Threading.Thread.Sleep(500)
+            Using prc As Process = Process.Start("pdftoppm", "-f 2 -l 2 -r 50 -singlefile -png """ & strNew & """ " & strPng)
+                prc.WaitForExit()
+                If prc.ExitCode = 0 AndAlso File.Exists(strPng & ".png") Then Exit For
+            End Using
+        Next
+        Using bmp As New Drawing.Bitmap(strPng & ".png")
+            Assert.True(bmp.Width > bmp.Height)
+            Dim blnRight As Boolean = False
+            For intX As Integer = CInt(bmp.Width * 0.86) To CInt(bmp.Width * 0.93)
+                For intY As Integer = 0 To bmp.Height - 1
+                    If bmp.GetPixel(intX, intY).GetBrightness() < 0.6 Then blnRight = True
+                Next
+            Next
+            Assert.True(blnRight)
+        End Using
     End Sub
 End Class
