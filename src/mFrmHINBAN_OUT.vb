@@ -486,8 +486,9 @@ Public Class mFrmHINBAN_OUT
             mlngCond1_From = txtinPnl1_F.Text
         Else
             bln番号範囲 = False
-            mlngCond1_From = txtinPnl1_F.Text
-            mlngCond1_To = txtinPnl1_T.Text
+            ' 空のボックスは Val で 0 とする
+            mlngCond1_From = Val(txtinPnl1_F.Text)
+            mlngCond1_To = Val(txtinPnl1_T.Text)
         End If
         '取得するＳＱＬの作成
         mstrSQL_Main &= " SELECT "
@@ -1171,7 +1172,7 @@ Public Class mFrmHINBAN_OUT
 
         ' The Text is converted to Integer for the lookup. Nine digits at most (999999999) stay
         ' below Integer's 2147483647.
-        fncMaker_GetNM(txtinPnl1_F.Text, strNM)
+        fncMaker_GetNM(Val(txtinPnl1_F.Text), strNM)
         txtinPnl1_F.Text = txtinPnl1_F.Text
         lblinPnl1_F.Text = strNM
 
@@ -1213,12 +1214,12 @@ Public Class mFrmHINBAN_OUT
         Dim [iF] As Integer
         Dim iT As Integer
 
-        fncMaker_GetNM(txtinPnl1_T.Text, strNM)
+        fncMaker_GetNM(Val(txtinPnl1_T.Text), strNM)
         txtinPnl1_T.Text = txtinPnl1_T.Text
         lblinPnl1_T.Text = strNM
 
-        [iF] = CType(txtinPnl1_F.Text, Integer)
-        iT = CType(txtinPnl1_T.Text, Integer)
+        [iF] = Val(txtinPnl1_F.Text)
+        iT = Val(txtinPnl1_T.Text)
         ' From greater than To only shows message 16; the values are kept and searching is not
         ' blocked.
         If [iF] > iT Then

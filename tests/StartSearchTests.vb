@@ -96,6 +96,16 @@ Public Class StartSearchTests
         Assert.Equal("さくら", mfrm.lblinPnl1_T.Text)
         Dim lstMsg = fncModal(Sub() psbRaise(mfrm.txtinPnl1_T, "OnLostFocus"))
         Assert.Equal({"入力誤り（大小関係）「From」「To」間で大小関係に誤りがあります。"}, lstMsg)
+        '空にしたボックスは 0 として扱い、落ちない
+        mfrm.txtinPnl1_F.Text = ""
+        psbRaise(mfrm.txtinPnl1_F, "OnLostFocus")
+        Assert.Equal("", mfrm.lblinPnl1_F.Text)
+        mfrm.txtinPnl1_T.Text = ""
+        psbRaise(mfrm.txtinPnl1_T, "OnLostFocus")
+        Assert.Equal("", mfrm.lblinPnl1_T.Text)
+        mfrm.txtinPnl1_T.Text = "1"
+        psbKey(mfrm, 11)
+        Assert.Equal({"1:A1001", "1:A1002", "1:B2001"}, fncRows())
     End Sub
 
     <Fact>
