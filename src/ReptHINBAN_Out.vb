@@ -123,7 +123,7 @@ Public Class ReptHINBAN_Out
 
     End Sub
 
-    Private Sub rptSize_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
+    Private Sub ReptHINBAN_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
         Dim i As Integer
 
@@ -187,7 +187,7 @@ Public Class ReptHINBAN_Out
         gcntFP.mcntFPintPbar(0) = mintDitailMax
     End Sub
 
-    Private Sub Rpt_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub ReptHINBAN_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         Dim lngCOL As Integer = gDBTable.Columns.Count
         Dim rowDitail As DataRow

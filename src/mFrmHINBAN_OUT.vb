@@ -82,7 +82,7 @@ Public Class mFrmHINBAN_OUT
 
 #Region "イニシャライズ処理"
 
-    Private Sub mFrm品番区分_OUT_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub mfrm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         '「担当者」「レベル」最終更新情報を一項目づつ設定する。
         gobjCommDB.Xml初期設定.Xml担当者 = Format(glngIni担当者, "00000")
         ' The staff code above is saved padded to five digits, e.g. 42 as "00042"; the level is
@@ -597,7 +597,7 @@ Public Class mFrmHINBAN_OUT
         NnsTxtSearch.Focus()
     End Sub
     '品番名称検索
-    Private Sub rdbKana_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdbNm.CheckedChanged
+    Private Sub rdbNm_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdbNm.CheckedChanged
         Call pnlCd_Kana_Ctrl()
         NnsTxtSearch.Focus()
     End Sub
@@ -1018,7 +1018,7 @@ Public Class mFrmHINBAN_OUT
         Call subOutData_Set()
     End Sub
 #End Region
-    Private Sub dgvSIRKRT_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvBody.CellContentClick
+    Private Sub dgvbody_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvBody.CellContentClick
         ' Only a click on content in the first column, the brand code, selects the row.
         If e.ColumnIndex = 0 Then
             Call subOutData_Set()
@@ -1130,7 +1130,7 @@ Public Class mFrmHINBAN_OUT
 
 #Region "品番区分1：Fancy製品区分コンボボックス選択処理"
     '「ブランド」選択処理
-    Private Sub cboinPnl1_F_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl1_F.SelectionChangeCommitted
+    Private Sub cboinPnl1_F_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl1_F.SelectionChangeCommitted
         ' SelectedIndex is used as a row index into gdtbMAKER. This holds only while the combo
         ' stays bound to that table in its row order. The row must carry CD and NM as well as the
         ' CDNM shown in the list.
@@ -1167,7 +1167,7 @@ Public Class mFrmHINBAN_OUT
     End Sub
 
     '「品番区分1：Fancy製品区分」キー入力時イベント
-    Private Sub txtinPnl1_F_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl1_F.LostFocus
+    Private Sub txtinPnl1_F_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl1_F.LostFocus
         Dim strNM As String = Nothing
 
         ' The Text is converted to Integer for the lookup. Nine digits at most (999999999) stay
@@ -1183,7 +1183,7 @@ Public Class mFrmHINBAN_OUT
 #Region "品番区分1：Ｔｏ製品区分 コンボボックス選択処理"
 
     '「品番区分1：Ｔｏ製品区分」選択処理
-    Private Sub cboinPnl1_T_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl1_T.SelectionChangeCommitted
+    Private Sub cboinPnl1_T_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl1_T.SelectionChangeCommitted
         Dim Dbr As System.Data.DataRow = gdtbMAKER.Rows(cboinPnl1_T.SelectedIndex)
         txtinPnl1_T.Text = Dbr("CD")
         lblinPnl1_T.Text = Dbr("NM").ToString
@@ -1209,7 +1209,7 @@ Public Class mFrmHINBAN_OUT
     End Sub
 
     '「品番区分1：Ｔｏ製品区分」キー入力時イベント
-    Private Sub txtinPnl1_T_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl1_T.LostFocus
+    Private Sub txtinPnl1_T_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl1_T.LostFocus
         Dim strNM As String = Nothing
         Dim [iF] As Integer
         Dim iT As Integer
@@ -1235,7 +1235,7 @@ Public Class mFrmHINBAN_OUT
 
 #Region "品番区分2：Fancy製品区分 コンボボックス選択処理"
 
-    Private Sub cboinPnl2_F_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl2_F.SelectionChangeCommitted
+    Private Sub cboinPnl2_F_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl2_F.SelectionChangeCommitted
         Dim Dbr As System.Data.DataRow = gdtbHINBAN.Rows(cboinPnl2_F.SelectedIndex)
 
         '品番区分１選択時の処理
@@ -1263,7 +1263,7 @@ Public Class mFrmHINBAN_OUT
 
     End Sub
 
-    Private Sub txtinPnl2_F_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl2_F.LostFocus
+    Private Sub txtinPnl2_F_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl2_F.LostFocus
         Dim strNM As String = Nothing
 
         fncHINBAN_GetNM(CInt(txtinPnl1_F.Text), txtinPnl2_F.Text, strNM)
@@ -1274,7 +1274,7 @@ Public Class mFrmHINBAN_OUT
 
 
 #Region "品番区分2：Ｔｏ製品区分 コンボボックス選択処理"
-    Private Sub cboinPnl2_T_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl2_T.SelectionChangeCommitted
+    Private Sub cboinPnl2_T_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboinPnl2_T.SelectionChangeCommitted
         Dim Dbr As System.Data.DataRow = gdtbHINBAN.Rows(cboinPnl2_T.SelectedIndex)
 
         txtinPnl2_T.Text = Dbr("SUB")
@@ -1299,7 +1299,7 @@ Public Class mFrmHINBAN_OUT
 
     End Sub
 
-    Private Sub txtinPnl2_T_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl2_T.LostFocus
+    Private Sub txtinPnl2_T_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtinPnl2_T.LostFocus
         Dim strNM As String = Nothing
         Dim [iF] As Integer
         Dim iT As Integer
