@@ -333,11 +333,11 @@ Public Class mFrmHINBAN_OUT
             Call .mcntFP_Init()                                                 'ファンクションキーパネル初期化
             '.mcntFPintF_FUNC(1 to 12) 0：非表示  1：表示
             .mcntFPintF_FUNC(0) = True
-            .mcntFPintF_FUNC(1) = True                              'Ｆ１ファンクション使用可
-            .mcntFPstrL_NAME(1) = "F" & F終了           'ラベル名
-            .mcntFPstrB_NAME(1) = "終了"             'ボタン名
-            .mcntFPcolBColor(1) = Color.LightCoral         'コントロールキーの色
-            .mcntFPcolFColor(1) = Color.Black   '文字色
+            .mcntFPintF_FUNC(F終了) = True                              'Ｆ１ファンクション使用可
+            .mcntFPstrL_NAME(F終了) = "F" & F終了           'ラベル名
+            .mcntFPstrB_NAME(F終了) = "終了"             'ボタン名
+            .mcntFPcolBColor(F終了) = Color.LightCoral         'コントロールキーの色
+            .mcntFPcolFColor(F終了) = Color.Black   '文字色
             .mcntFPintF_FUNC(F中止) = False
             .mcntFPstrL_NAME(F中止) = "F" & F中止
             .mcntFPstrB_NAME(F中止) = "中止"
@@ -1007,8 +1007,7 @@ Public Class mFrmHINBAN_OUT
 
     'データグリッドのエンターで選択処理
     Private Sub dgvbody_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvBody.KeyDown
-        ' 13 is Enter.
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             Call subOutData_Set()
         End If
     End Sub
