@@ -125,8 +125,6 @@ Public Class ReptHINBAN_Out
 
     Private Sub ReptHINBAN_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
-        Dim i As Integer
-
         txtHead.Text = "<< 品番マスタ 一覧表  >> "
         ' Headings come from gudtItemNM entries 2 to 15. The name column reuses entry 2 with 名称
         ' appended.
@@ -189,7 +187,6 @@ Public Class ReptHINBAN_Out
 
     Private Sub ReptHINBAN_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
-        Dim lngCOL As Integer = gDBTable.Columns.Count
         Dim rowDitail As DataRow
 
         '終了チェック 終了ならTRUE

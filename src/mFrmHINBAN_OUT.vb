@@ -288,8 +288,6 @@ Public Class mFrmHINBAN_OUT
     End Sub
 
     Private Sub subP_Reset()
-        Dim strNM As String = Nothing
-
         lblinPnl1_F.Text = ""
         cboinPnl1_F.Visible = True
         txtinPnl1_F.Enabled = True
@@ -728,7 +726,7 @@ Public Class mFrmHINBAN_OUT
     ''' touching Rows(0).
     ''' </summary>
     Private Function fcGet_Exec() As Boolean
-        Dim lngRecCount As Decimal
+        Dim lngRecCount As Long
         lngRecCount = 0
         Me.Refresh()
         '検索ＤＢ処理
@@ -811,11 +809,8 @@ Public Class mFrmHINBAN_OUT
     ''' </summary>
     Private Sub subDataGrid_Set()
         Dim ObjCol As New System.Windows.Forms.DataGridViewTextBoxColumn
-        Dim ObjColB As New System.Windows.Forms.DataGridViewButtonColumn
         Dim i As Integer
         Dim j As Integer
-        j = dgvBody.Columns.Count - 1
-        i = 0
         '選択ボタンを付加するかどうかは選択により使い分け
         '一旦、すべての列情報をクリアー
         For j = dgvBody.Columns.Count - 1 To 0 Step -1
@@ -1056,7 +1051,6 @@ Public Class mFrmHINBAN_OUT
     'ブランド一覧取得
     Private Sub subMakerNM()
         Dim dtcKey(0) As System.Data.DataColumn
-        Dim strNM As String = ""
         ' The CD and CDNM schema is created only for an empty table. A successful fetch then
         ' replaces gdtbMAKER entirely; on failure the combos bind to the empty table.
         If gdtbMAKER.Columns.Count = 0 Then
@@ -1074,7 +1068,6 @@ Public Class mFrmHINBAN_OUT
     '品番一覧取得
     Private Sub subHinbanNM()
         Dim dtcKey(0) As System.Data.DataColumn
-        Dim strNM As String = ""
         If gdtbHINBAN.Columns.Count = 0 Then
             dtcKey(0) = gdtbHINBAN.Columns.Add("CD", GetType(Integer))
             gdtbHINBAN.PrimaryKey = dtcKey
@@ -1320,7 +1313,6 @@ Public Class mFrmHINBAN_OUT
 
 #Region "ＣＳＶ書き出し処理"
     Private Sub subＣＳＶ書出処理()
-        Dim strFile As String
         Dim intpo As Integer
         With gobjCommDB
             .mstrCSV_Write_Title = "品番マスタＣＳＶ書出し"
@@ -1336,7 +1328,6 @@ Public Class mFrmHINBAN_OUT
             .mstrCSV_Write_Name = "品番(MF).csv"
             .mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV" : .mstrCSV_Write_Filter_Chk = ".CSV"
             .pfcCSV_Write_Main()
-            strFile = .mstrCSV_Write_File_Name
             intpo = .mintCSV_Write_Status
         End With
 
@@ -1442,7 +1433,6 @@ Public Class mFrmHINBAN_OUT
 #Region "ＰＤＦ書き出し処理"
     Private Function subPDFFile_Out() As Integer
         Dim intpo As Integer
-        Dim strFile As String
         With gobjCommDB
             ' PDF output reuses the CSV save-dialog fields of gobjCommDB with a PDF name and
             ' filter.
@@ -1451,7 +1441,6 @@ Public Class mFrmHINBAN_OUT
             .mstrCSV_Write_Name = "品番(MF).PDF"
             .mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF" : .mstrCSV_Write_Filter_Chk = ".PDF"
             .pfcCSV_Write_Main()
-            strFile = .mstrCSV_Write_File_Name
             intpo = .mintCSV_Write_Status
         End With
 
