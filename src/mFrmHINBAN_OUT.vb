@@ -96,8 +96,6 @@ Public Class mFrmHINBAN_OUT
         If blnDBOpen Then gobjCommDB.mcnnMate.Close()
     End Sub
     Private Sub mfrm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim objProcess As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
-
         gstrAPL_PATH = System.Windows.Forms.Application.StartupPath
 
         '共通クラスの初期処理を行う
