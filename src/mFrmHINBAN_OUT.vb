@@ -442,7 +442,7 @@ Public Class mFrmHINBAN_OUT
             mFrmRptPrint = Nothing
         ElseIf e = FＰＤＦ Then     'ＰＤＦ出力
             ' The file dialog runs first, and the report form opens only when it returns status 0.
-            Dim intpo As Integer = subPDFFile_Out()
+            Dim intpo As Integer = fncPDFFile_Out()
             If intpo = 0 Then
                 gintPrintType = 3   '1:設定画面 2:即実行画面" 3:ＰＤＦ出力
                 mFrmRptPrint.ShowDialog()
@@ -1429,7 +1429,7 @@ Public Class mFrmHINBAN_OUT
 #End Region
 
 #Region "ＰＤＦ書き出し処理"
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim intpo As Integer
         With gobjCommDB
             ' PDF output reuses the CSV save-dialog fields of gobjCommDB with a PDF name and
