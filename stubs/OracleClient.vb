@@ -80,12 +80,6 @@ Namespace System.Data.OracleClient
             Connection = cnn
         End Sub
 
-        Public Function ExecuteScalar() As Object
-            Using cmd As SqliteCommand = fncLiteCommand()
-                Return cmd.ExecuteScalar()
-            End Using
-        End Function
-
         ' Oracle の書き方を SQLite で通る形へ直したコマンドを作る
         Friend Function fncLiteCommand() As SqliteCommand
             Dim strSQL As String = Regex.Replace(CommandText, "\(\+\)", "")
