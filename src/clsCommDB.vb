@@ -72,12 +72,7 @@ Public Class clsCommDB
 
     'メッセージ取得（intFrom～intTo の最初のメッセージを mstrMsg_1 へ）
     Public Function FncGET_MSG(ByVal intFrom As Integer, ByVal intTo As Integer) As Boolean
-        Dim dtbMsg As New DataTable
-        mstrMsg_1 = ""
-        If Not pfcSQL_Fill(mcnnMate, "SELECT MSG FROM MESSAGE WHERE MSGNO BETWEEN :MSGF AND :MSGT ORDER BY MSGNO", dtbMsg, ":MSGF", intFrom, ":MSGT", intTo) _
-           OrElse dtbMsg.Rows.Count = 0 Then Return False
-        mstrMsg_1 = dtbMsg.Rows(0)("MSG").ToString
-        Return True
+        Return pfcSQL_Name(mcnnMate, "SELECT MSG FROM MESSAGE WHERE MSGNO BETWEEN :MSGF AND :MSGT ORDER BY MSGNO", mstrMsg_1, ":MSGF", intFrom, ":MSGT", intTo)
     End Function
 
     'ＳＱＬを実行して結果を dtb へ（objPrm は 名前, 値 の順に並べる）
@@ -93,6 +88,15 @@ Public Class clsCommDB
         Catch ex As Exception
             Return False
         End Try
+    End Function
+
+    'ＳＱＬの最初の行の最初の列を strName へ（なければ空で False）
+    Public Shared Function pfcSQL_Name(ByVal cnn As OracleConnection, ByVal strSQL As String, ByRef strName As String, ByVal ParamArray objPrm() As Object) As Boolean
+        Dim dtb As New DataTable
+        strName = ""
+        If Not pfcSQL_Fill(cnn, strSQL, dtb, objPrm) OrElse dtb.Rows.Count = 0 Then Return False
+        strName = dtb.Rows(0)(0).ToString
+        Return True
     End Function
 
     'ＣＳＶ（ＰＤＦ）書出し先の選択

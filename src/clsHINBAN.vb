@@ -13,12 +13,8 @@ Public Class clsHINBAN
 
     '品番名称取得
     Public Function Fnc品番_Check() As Boolean
-        Dim dtbHinban As New DataTable
-        mstrHINBAN_NM = ""
-        If Not clsCommDB.pfcSQL_Fill(mcnnMate, "SELECT NM FROM HINBAN WHERE KAISYA = :KAISYA AND MAKER = :MAKER AND HINBAN = :HINBAN", dtbHinban, _
-                                     ":KAISYA", mintKAISYA, ":MAKER", mintMAKER, ":HINBAN", mstrHINBAN) OrElse dtbHinban.Rows.Count = 0 Then Return False
-        mstrHINBAN_NM = dtbHinban.Rows(0)("NM").ToString
-        Return True
+        Return clsCommDB.pfcSQL_Name(mcnnMate, "SELECT NM FROM HINBAN WHERE KAISYA = :KAISYA AND MAKER = :MAKER AND HINBAN = :HINBAN", mstrHINBAN_NM, _
+                                     ":KAISYA", mintKAISYA, ":MAKER", mintMAKER, ":HINBAN", mstrHINBAN)
     End Function
 
     '画面で組み立てたＳＱＬをそのまま実行し、結果を mDBTable へ

@@ -12,12 +12,8 @@ Public Class clsMAKER
 
     'ブランド名称取得
     Public Function fncMaker_Check() As Boolean
-        Dim dtbMaker As New DataTable
-        mstrMaker_Name = ""
-        If Not clsCommDB.pfcSQL_Fill(mcnnMate, "SELECT NM FROM MAKER WHERE KAISYA = :KAISYA AND CD = :CD", dtbMaker, _
-                                     ":KAISYA", mintKaisya, ":CD", mintCd) OrElse dtbMaker.Rows.Count = 0 Then Return False
-        mstrMaker_Name = dtbMaker.Rows(0)("NM").ToString
-        Return True
+        Return clsCommDB.pfcSQL_Name(mcnnMate, "SELECT NM FROM MAKER WHERE KAISYA = :KAISYA AND CD = :CD", mstrMaker_Name, _
+                                     ":KAISYA", mintKaisya, ":CD", mintCd)
     End Function
 
     '会社のブランド一覧（CD, NM, コンボ表示用 CDNM）をコード順に取得

@@ -9,12 +9,8 @@ Namespace clsSNAME
         Public mstrSname_Name As String                         '名称（なければ空）
 
         Public Function fncSname_Check() As Boolean
-            Dim dtbSname As New DataTable
-            mstrSname_Name = ""
-            If Not clsCommDB.pfcSQL_Fill(gobjCommDB.mcnnMate, "SELECT NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", dtbSname, _
-                                         ":KAISYA", mintKaisya, ":MAIN", mintMain, ":SUB", mlngSub) OrElse dtbSname.Rows.Count = 0 Then Return False
-            mstrSname_Name = dtbSname.Rows(0)("NM").ToString
-            Return True
+            Return clsCommDB.pfcSQL_Name(gobjCommDB.mcnnMate, "SELECT NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", mstrSname_Name, _
+                                         ":KAISYA", mintKaisya, ":MAIN", mintMain, ":SUB", mlngSub)
         End Function
     End Class
 End Namespace
