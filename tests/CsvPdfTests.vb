@@ -1,5 +1,5 @@
 ''' <summary>
-''' F7 ＰＤＦ、F8 ＣＳＶ（ジョブ 7、8）：保存ダイアログ、書き出したファイル、ログ、覚えたフォルダ
+''' F7 ＰＤＦ、F8 ＣＳＶ：保存ダイアログ、書き出したファイル、ログ、覚えたフォルダ
 ''' </summary>
 Public Class CsvPdfTests
     Implements IDisposable

@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' 呼出し元からの品番選択（ジョブ 9）
+''' 呼出し元からの品番選択
 ''' </summary>
 Public Class PickerTests
 

@@ -1,7 +1,7 @@
 Imports DataDynamics.ActiveReports
 
 ''' <summary>
-''' F5 表示、F6 即印字（ジョブ 5、6）：帳票のページ、行、見出し、網掛け、ブックマーク、印字
+''' F5 表示、F6 即印字：帳票のページ、行、見出し、網掛け、ブックマーク、印字
 ''' </summary>
 Public Class ReportTests
     Implements IDisposable

@@ -1,5 +1,5 @@
 ''' <summary>
-''' 起動、検索、ブランド範囲、中止、終了（ジョブ 1～4、10）
+''' 起動、検索、ブランド範囲、中止、終了
 ''' </summary>
 Public Class StartSearchTests
     Implements IDisposable
