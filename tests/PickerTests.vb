@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' 呼出し元からの品番選択
 ''' </summary>
@@ -25,18 +23,14 @@ Public Class PickerTests
         Return frm
     End Function
 
-    Private Shared Sub psbInvoke(ByVal ctl As Control, ByVal strOn As String, ByVal e As EventArgs)
-        ctl.GetType().GetMethod(strOn, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(ctl, {e})
-    End Sub
-
     <Fact>
     Public Sub Picker_F12EnterDoubleClickOrBrandCell_ReturnsTheRowAndCloses()
         Dim lstSeen As New List(Of String)
         Dim acts As New List(Of Action(Of mFrmHINBAN_OUT)) From {
             Sub(f) psbKey(f, 12),
-            Sub(f) psbInvoke(f.dgvBody, "OnKeyDown", New KeyEventArgs(Keys.Enter)),
-            Sub(f) psbInvoke(f.dgvBody, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 1)),
-            Sub(f) psbInvoke(f.dgvBody, "OnCellContentClick", New DataGridViewCellEventArgs(0, 1))}
+            Sub(f) psbRaise(f.dgvBody, "OnKeyDown", New KeyEventArgs(Keys.Enter)),
+            Sub(f) psbRaise(f.dgvBody, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 1)),
+            Sub(f) psbRaise(f.dgvBody, "OnCellContentClick", New DataGridViewCellEventArgs(0, 1))}
         For Each act In acts
             Dim frm = fncPick(0, Sub(f)
                                      lstSeen.Add(f.lblTITLE.Text & f.CntFP.mcntFPintF_FUNC(12))

@@ -147,7 +147,7 @@ Public Class StartSearchTests
         mfrm = fncOpen()
         Dim fncTyped = Function(txt As NnsTextBox.NnsTextBox, chr As Char) As Boolean
                            Dim e As New KeyPressEventArgs(chr)
-                           txt.GetType().GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(txt, {e})
+                           psbRaise(txt, "OnKeyPress", e)
                            Return Not e.Handled
                        End Function
         mfrm.txtinPnl1_F.Text = "" : mfrm.txtinPnl1_F.SelectionStart = 0
